@@ -68,8 +68,8 @@ Public Module TestSupport
         Return New Main() With {.logFileName = LogFile}
     End Function
 
-    Public Sub RunHandler(ByVal window As Main, ByVal handlerName As String)
-        GetType(Main).GetMethod(handlerName, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(window, New Object() {window, EventArgs.Empty})
+    Public Sub RunHandler(ByVal window As Main, ByVal handlerName As String, Optional ByVal e As EventArgs = Nothing)
+        GetType(Main).GetMethod(handlerName, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(window, New Object() {window, If(e, EventArgs.Empty)})
     End Sub
 
     Public Sub SetField(ByVal window As Main, ByVal fieldName As String, ByVal value As Object)
