@@ -12,6 +12,8 @@ Public Class WindowTests
         UseNewWorkingFolder()
         Using window As Main = NewWindow()
             Dim button As PictureBox = CType(window.Controls("picboxExpandCollapse"), PictureBox)
+            ' The collapse and minimize boxes sit at the right edge, which a window manager cuts off past the maximum width.
+            Assert.True(window.Width <= window.MaximumSize.Width)
 
             RunHandler(window, "picboxExpandCollapse_Click")
             AssertResourceImage("expand", button.Image)
