@@ -419,6 +419,7 @@ Public Class Main
             ' 12-hour form with AM/PM so afternoon times still compare correctly.
             sSQL = "SELECT fEndTime, fEndDate, fOPCTagName, TZ.fName AS ZoneName, TZ.fZoneNumber, fDeviceAddress, " & _
                     " fInstanceNumber, fTimeDuration, fDurationMinutes, fObjectCode, fAttribute, fStartDate, fStartTime, " & _
+                    " fSchedulerExecuteDate, fSchedulerExecuteTime, " & _
                     " fCallConfirmedTime, fCallConfirmedDate, fExecuteTryCount, TEO.fPK as fPK, " & _
                     " fExecuted, fType, rCurtailedRequest " & _
                     " FROM tbl_Executed_Overrides TEO INNER JOIN tbl_Zone TZ " & _
@@ -453,8 +454,8 @@ Public Class Main
                 Dim dtStartTime2 As Date = rsRecordSet.Fields("fStartTime").Value
                 Dim dtStart As Date = New Date(dtStartDate2.Year, dtStartDate2.Month, dtStartDate2.Day, dtStartTime2.Hour, dtStartTime2.Minute, 0)
 
-                Dim dtExecuteDate As Date = rsRecordSet.Fields("fStartDate").Value
-                Dim dtExecuteTime As Date = rsRecordSet.Fields("fStartTime").Value
+                Dim dtExecuteDate As Date = rsRecordSet.Fields("fSchedulerExecuteDate").Value
+                Dim dtExecuteTime As Date = rsRecordSet.Fields("fSchedulerExecuteTime").Value
                 Dim dtExecute As Date = New Date(dtExecuteDate.Year, dtExecuteDate.Month, dtExecuteDate.Day, dtExecuteTime.Hour, dtExecuteTime.Minute, 0)
                 Dim lDifferenceInMinutes As Long = DateDiff(DateInterval.Minute, dtStart, dtExecute)
 
@@ -695,13 +696,12 @@ Public Class Main
         '   added 02/08/2008
         ohttp.SetTimeouts(iTimeout, iTimeout, iTimeout, iTimeout)
 
-        ' Open runs outside the Try, so a rejected URL raises to the caller. Only failures during
-        ' Send are logged here, and those return False.
-        ohttp.Open("GET", sWebURL, False)
-
-        ohttp.SetRequestHeader("User-Agent", "Mozilla/4.0 (compatible; MyApp 1.0; Windows NT 5.1)")
-        logStatus("Send GET request to " & sWebURL)
+        ' A URL that Open rejects and failures during Send are logged here, and those return False.
         Try
+            ohttp.Open("GET", sWebURL, False)
+
+            ohttp.SetRequestHeader("User-Agent", "Mozilla/4.0 (compatible; MyApp 1.0; Windows NT 5.1)")
+            logStatus("Send GET request to " & sWebURL)
             ohttp.Send()
 
             logStatus("Read GET status")
@@ -868,8 +868,8 @@ Public Class Main
         End Try
     End Sub
     ''' <summary>
-    ''' Writes pending overrides to PendingOverrides.log in the current working directory, replacing
-    ''' any old file, and opens it in Notepad.
+    ''' Writes pending scheduled overrides to PendingOverrides.log in the current working directory,
+    ''' replacing any old file, and opens it in Notepad.
     ''' </summary>
     Private Sub btnPending_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPending.Click
 
@@ -946,11 +946,12 @@ Public Class Main
 
                 If rsRecordset.Fields("fType").Value = SCHEDULED_OVERRIDE Then
                     sData = sTimeString & " on " & rsRecordset.Fields("fStartDate").Value & " at " & rsRecordset.Fields("fStartTime").Value & " for Zone #" & rsRecordset.Fields("fZoneNumber").Value & " (" & rsRecordset.Fields("ZoneName").Value & ")"
+                    fpendingStream.WriteLine(sData)
                 End If
-                fpendingStream.WriteLine(sData)
 
                 rsRecordset.MoveNext()
             Loop
+            fpendingStream.Close()
             If System.IO.File.Exists("PendingOverrides.log") Then Process.Start("Notepad.exe", "PendingOverrides.log")
         Catch ex As Exception
             IO.File.AppendAllText(logFileName, Format(Now, "hh:mm:sst").ToLower & ": " & ex.Message)
@@ -985,7 +986,7 @@ Public Class Main
                 End If
             End Try
             ' Closed here so the next heartbeat opens a fresh connection.
-            activeConn.Close()
+            If activeConn.State Then activeConn.Close()
             Windows.Forms.Cursor.Current = Cursors.Default
         End Try
 
@@ -1084,6 +1085,7 @@ Public Class Main
 
                 rsRecordset.MoveNext()
             Loop
+            fpendingStream.Close()
             If System.IO.File.Exists("OverrideHistory.log") Then
                 Process.Start("Notepad.exe", "OverrideHistory.log")
             End If
@@ -1117,7 +1119,7 @@ Public Class Main
                     IO.File.AppendAllText(logFileName, Format(Now, "hh:mm:sst").ToLower & ": " & ex.StackTrace)
                 End If
             End Try
-            activeConn.Close()
+            If activeConn.State Then activeConn.Close()
             Windows.Forms.Cursor.Current = Cursors.Default
         End Try
 
@@ -1172,6 +1174,7 @@ Public Class Main
             ' showRequestHistory drops tbl_Failed_temp itself. This method still owns and closes
             ' the stream.
             showRequestHistory(sSQL, "tbl_Failed_temp", fpendingStream)
+            fpendingStream.Close()
 
             If System.IO.File.Exists("FailureHistory.log") Then
                 Process.Start("Notepad.exe", "FailureHistory.log")
@@ -1190,7 +1193,7 @@ Public Class Main
                 IO.File.AppendAllText(logFileName, Format(Now, "hh:mm:sst").ToLower & ": " & ex.StackTrace)
             End Try
 
-            activeConn.Close()
+            If activeConn.State Then activeConn.Close()
             showStandardPointer()
         End Try
     End Sub

@@ -60,7 +60,7 @@ Public Module Utilities
             ' Zero minutes are left out, so 60 minutes reads as "1 hour".
             If xMinutes > 0 Then
 
-                xTimeSpanStr = xTimeSpanStr & ", " & xMinutes & " minutes"
+                xTimeSpanStr = xTimeSpanStr & ", " & xMinutes & IIf(xMinutes > 1, " minutes", " minute")
 
             End If
 
@@ -68,7 +68,7 @@ Public Module Utilities
 
             If xMinutes > 0 Then
 
-                xTimeSpanStr = xMinutes & " minutes"
+                xTimeSpanStr = xMinutes & IIf(xMinutes > 1, " minutes", " minute")
 
             End If
 

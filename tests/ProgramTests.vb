@@ -34,7 +34,7 @@ Public Class ProgramTests
             Try
                 ' The refusal waits in a message box, titled with the program's name, until it is
                 ' acknowledged.
-                Assert.NotEqual("", RunTool("timeout", "30 xdotool search --sync --name ^ZoneDialStatusWindow$").Trim())
+                Assert.NotEqual("", RunTool("timeout", "30 xdotool search --sync --onlyvisible --name ^ZoneDialStatusWindow$").Trim())
                 Assert.False(program.HasExited)
                 RunTool("xdotool", "key Return")
                 Assert.True(program.WaitForExit(10000))
