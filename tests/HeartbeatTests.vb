@@ -5,7 +5,7 @@ Imports System.Net.Sockets
 Public Class HeartbeatTests
 
     <Fact>
-    Public Sub DatabaseStatus_J2()
+    Public Sub DatabaseStatus()
         UseNewWorkingFolder()
         Using window As Main = NewWindow()
             Tick(window)
@@ -22,7 +22,7 @@ Public Class HeartbeatTests
     End Sub
 
     <Fact>
-    Public Sub EventLog_ListsTodaysResultsNewestOnTop_J7()
+    Public Sub EventLog_ListsTodaysResultsNewestOnTop()
         UseNewWorkingFolder()
         Dim today As Date = Now.Date
         CreateDatabase(ZONE_ROW,
@@ -55,7 +55,7 @@ Public Class HeartbeatTests
     End Sub
 
     <Fact>
-    Public Sub OpcStatus_FollowsTheTicksResults_J3()
+    Public Sub OpcStatus_FollowsTheTicksResults()
         UseNewWorkingFolder()
         Dim today As Date = Now.Date
         CreateDatabase(ZONE_ROW,
@@ -72,7 +72,7 @@ Public Class HeartbeatTests
     End Sub
 
     <Fact>
-    Public Sub LoginAndUpdateLabels_J8()
+    Public Sub LoginAndUpdateLabels()
         UseNewWorkingFolder()
         Dim yesterday As Date = Now.Date.AddDays(-1)
         CreateDatabase("INSERT INTO tbl_Status VALUES (" & Stored(yesterday) & ", " & Stored(TimeOnly(#2:05:09 PM#)) & ", " &
@@ -110,7 +110,7 @@ Public Class HeartbeatTests
     End Function
 
     <Fact>
-    Public Sub RestartsTheMissingParts_J4_J5_J6()
+    Public Sub RestartsTheMissingParts()
         UseNewWorkingFolder()
         CreateDatabase()
         Using window As Main = NewWindow()
@@ -147,7 +147,7 @@ Public Class HeartbeatTests
     End Sub
 
     <Fact>
-    Public Sub WebsiteStatus_FollowsTheWebServer_J9()
+    Public Sub WebsiteStatus_FollowsTheWebServer()
         UseNewWorkingFolder()
         Dim portFinder As New TcpListener(IPAddress.Loopback, 0)
         portFinder.Start()

@@ -28,7 +28,7 @@ Public Class ProgramTests
     End Function
 
     <Fact>
-    Public Sub Start_RefusedLicenceEndsTheProgram_J1()
+    Public Sub Start_RefusedLicenceEndsTheProgram()
         UseNewWorkingFolder()
         Using program As Process = Launch("ZoneDialStatusWindow.exe", "")
             Try
@@ -50,7 +50,7 @@ Public Class ProgramTests
     <Theory>
     <InlineData("Main_Window_Closing")>
     <InlineData("btnClose_Click")>
-    Public Sub Closing_EndsTheProgram_J16(ByVal handlerName As String)
+    Public Sub Closing_EndsTheProgram(ByVal handlerName As String)
         UseNewWorkingFolder()
         Using program As Process = Launch("ZoneDialStatusWindow.Tests.exe", handlerName)
             Assert.True(program.WaitForExit(30000))

@@ -37,20 +37,20 @@ Public Class ReportTests
     End Function
 
     <Fact>
-    Public Sub PendingReport_J11()
+    Public Sub PendingReport()
         Assert.Equal({Line("", today.AddDays(1).AddHours(8)), Line("", today.AddDays(1).AddHours(9))},
                      Report("btnPending_Click", "PendingOverrides.log"))
     End Sub
 
     <Fact>
-    Public Sub HistoryReport_J12()
+    Public Sub HistoryReport()
         ' Scheduled rows show when they ran, immediate rows when they started.
         Assert.Equal({Line("SCHEDULED ", today.AddDays(-1).AddHours(10)), Line("IMMEDIATE ", today.AddDays(-30).AddHours(10))},
                      Report("btnHistory_Click", "OverrideHistory.log"))
     End Sub
 
     <Fact>
-    Public Sub FailedReport_J13()
+    Public Sub FailedReport()
         Assert.Equal({Line("SCHEDULED ", today.AddDays(1).AddHours(9)), Line("SCHEDULED ", today.AddDays(1).AddHours(8.5))},
                      Report("btnFailed_Click", "FailureHistory.log"))
     End Sub

@@ -8,7 +8,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub CollapseAndExpand_J14()
+    Public Sub CollapseAndExpand()
         UseNewWorkingFolder()
         Using window As Main = NewWindow()
             Dim button As PictureBox = CType(window.Controls("picboxExpandCollapse"), PictureBox)
@@ -26,7 +26,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub Minimize_J15()
+    Public Sub Minimize()
         UseNewWorkingFolder()
         Using window As Main = NewWindow()
             window.WindowState = FormWindowState.Normal
@@ -36,7 +36,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub Refresh_RunsTheNextHeartbeatAtOnce_J10()
+    Public Sub Refresh_RunsTheNextHeartbeatAtOnce()
         UseNewWorkingFolder()
         Using window As Main = NewWindow()
             RunHandler(window, "btnRefresh_Click")
