@@ -133,7 +133,6 @@ Public Class Main
         ' also ticks the box.
         cbMonitorWebLink.Checked = File.Exists("C:\ZoneDial\WeblinkStart_YES.txt")
         cbMonitorWebLink.Visible = cbMonitorWebLink.Checked
-        cbMonitorWebLink.Visible = cbMonitorWebLink.Visible
         lblWebLink.Visible = cbMonitorWebLink.Visible
         lblWeblinkServer.Visible = cbMonitorWebLink.Visible
         Dim sText As String = "ZoneDial Status Window activated " & DateTime.Now.ToString("F")
@@ -409,7 +408,6 @@ Public Class Main
             ' On the first tick the window reaches back two hours, so recent results appear as
             ' soon as the monitor opens.
             If bFirstTime Then
-                sLastUpdateTime = Now()
                 sLastUpdateTime = DateAdd(DateInterval.Hour, -2, DateTime.Now)
                 bFirstTime = False
             End If
