@@ -3,7 +3,7 @@ Imports ADODB
 
 Public Class Main
     Dim bFirstTime As Boolean = True
-    Dim sLastUpdateTime As DateTime
+    Dim dtLastUpdateTime As DateTime
 
     Const TBL_STATUS_REC_KEY As String = "18000000000000000000"
     ''' <summary>
@@ -408,12 +408,12 @@ Public Class Main
             ' On the first tick the window reaches back two hours, so recent results appear as
             ' soon as the monitor opens.
             If bFirstTime Then
-                sLastUpdateTime = DateAdd(DateInterval.Hour, -2, DateTime.Now)
+                dtLastUpdateTime = DateAdd(DateInterval.Hour, -2, DateTime.Now)
                 bFirstTime = False
             End If
 
             ' Selects today's rows that either executed or went past MAX_RETRY_COUNT tries (more
-            ' than 5, so 6 or more), stamped at or after sLastUpdateTime. The time is written in
+            ' than 5, so 6 or more), stamped at or after dtLastUpdateTime. The time is written in
             ' 12-hour form with AM/PM so afternoon times still compare correctly.
             sSQL = "SELECT fEndTime, fEndDate, fOPCTagName, TZ.fName AS ZoneName, TZ.fZoneNumber, fDeviceAddress, " & _
                     " fInstanceNumber, fTimeDuration, fDurationMinutes, fObjectCode, fAttribute, fStartDate, fStartTime, " & _
@@ -423,11 +423,11 @@ Public Class Main
                     " FROM tbl_Executed_Overrides TEO INNER JOIN tbl_Zone TZ " & _
                     " ON TEO.rZone = TZ.fPK " & _
                     " WHERE (fExecuted = 1 OR fExecuteTryCount > " & MAX_RETRY_COUNT & ") AND " & _
-                    " (fSchedulerExecuteDate = #" & dtEndDate & "# AND fSchedulerExecuteTime >= #" & Format(sLastUpdateTime, "hh:mm:ss tt") & "#)"
+                    " (fSchedulerExecuteDate = #" & dtEndDate & "# AND fSchedulerExecuteTime >= #" & Format(dtLastUpdateTime, "hh:mm:ss tt") & "#)"
 
             ' Taken before the query runs, so the next tick reads from the moment this one
             ' started.
-            sLastUpdateTime = Now()
+            dtLastUpdateTime = Now()
 
             activeConn.Execute(sSQL)
 
@@ -462,7 +462,7 @@ Public Class Main
                 ' to bring things back in sync...
                 dDurationMins = Math.Max(1, dDurationMins - lDifferenceInMinutes)
 
-                Dim sStartToType As String = Format(dtExecute, "hh:mm tt, MM/dd/yy")
+                Dim sExecuteTime As String = Format(dtExecute, "hh:mm tt, MM/dd/yy")
 
                 ' An fExecuted value of 1 means success. Every other row reached this query
                 ' through its retry count.
@@ -472,10 +472,10 @@ Public Class Main
                     Dim sTimeString As String = getTimeString(iTimeDuration, iDurationMinutes)
 
                     If rsRecordSet.Fields("fType").Value = CURTAIL_OVERRIDE Then
-                        sText = "[" & sStartToType & "] " & "CURTAILED Zone #" & rsRecordSet.Fields("fZoneNumber").Value & " in " & getHoursMins(dDurationMins) & " (" & rsRecordSet.Fields("ZoneName").Value & ")."
+                        sText = "[" & sExecuteTime & "] " & "CURTAILED Zone #" & rsRecordSet.Fields("fZoneNumber").Value & " in " & getHoursMins(dDurationMins) & " (" & rsRecordSet.Fields("ZoneName").Value & ")."
                         AddTextToList(sText, False)
                     Else
-                        sText = "[" & sStartToType & "] ACTIVATED Zone #" & rsRecordSet.Fields("fZoneNumber").Value & " - " & getHoursMins(dDurationMins) & " (" & rsRecordSet.Fields("ZoneName").Value & "). User requested " & sTimeString & " starting at " & rsRecordSet.Fields("fStartTime").Value & " on " & rsRecordSet.Fields("fStartDate").Value
+                        sText = "[" & sExecuteTime & "] ACTIVATED Zone #" & rsRecordSet.Fields("fZoneNumber").Value & " - " & getHoursMins(dDurationMins) & " (" & rsRecordSet.Fields("ZoneName").Value & "). User requested " & sTimeString & " starting at " & rsRecordSet.Fields("fStartTime").Value & " on " & rsRecordSet.Fields("fStartDate").Value
                         AddTextToList(sText, False)
                     End If
 
@@ -494,7 +494,7 @@ Public Class Main
                         iExecuteTryCount = rsRecordSet.Fields("fExecuteTryCount").Value
                     End If
                     If iExecuteTryCount >= MAX_RETRY_COUNT Then
-                        sText = "[" & sStartToType & "] ZONE ACTIVATION FAILURE - Zone #" & rsRecordSet.Fields("fZoneNumber").Value & " (" & rsRecordSet.Fields("ZoneName").Value & ")  " & _
+                        sText = "[" & sExecuteTime & "] ZONE ACTIVATION FAILURE - Zone #" & rsRecordSet.Fields("fZoneNumber").Value & " (" & rsRecordSet.Fields("ZoneName").Value & ")  " & _
                         "DUMP = " & rsRecordSet.Fields("fOPCTagName").Value & _
                         " || " & rsRecordSet.Fields("fDeviceAddress").Value & _
                         " || " & rsRecordSet.Fields("fInstanceNumber").Value & _
@@ -504,7 +504,7 @@ Public Class Main
                         " || " & rsRecordSet.Fields("fPK").Value
                         AddTextToList(sText, False)
                     Else
-                        sText = "[" & sStartToType & "] try #" & iExecuteTryCount & " of  " & MAX_RETRY_COUNT & " failed - Zone #" & rsRecordSet.Fields("fZoneNumber").Value & " (" & rsRecordSet.Fields("ZoneName").Value & ")  " & _
+                        sText = "[" & sExecuteTime & "] try #" & iExecuteTryCount & " of  " & MAX_RETRY_COUNT & " failed - Zone #" & rsRecordSet.Fields("fZoneNumber").Value & " (" & rsRecordSet.Fields("ZoneName").Value & ")  " & _
                             "DUMP = " & rsRecordSet.Fields("fOPCTagName").Value & _
                             " || " & rsRecordSet.Fields("fDeviceAddress").Value & _
                             " || " & rsRecordSet.Fields("fInstanceNumber").Value & _
@@ -998,7 +998,7 @@ Public Class Main
     Sub showHistory()
         Dim sSQL As String
         Dim rsRecordset As ADODB.Recordset = Nothing
-        Dim fpendingStream As StreamWriter = Nothing
+        Dim fhistoryStream As StreamWriter = Nothing
         Dim sData As String = ""
 
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -1020,7 +1020,7 @@ Public Class Main
 
 
             If System.IO.File.Exists("OverrideHistory.log") Then System.IO.File.Delete("OverrideHistory.log")
-            fpendingStream = New System.IO.StreamWriter("OverrideHistory.log", False)
+            fhistoryStream = New System.IO.StreamWriter("OverrideHistory.log", False)
 
             ' Dates are compared with >, so the scheduled part covers today minus 8 days through
             ' now, and a row from 9 days ago is left out. Immediate overrides are included
@@ -1079,11 +1079,11 @@ Public Class Main
                       " (" & rsRecordset.Fields("ZoneName").Value & ")"
 
                 End If
-                fpendingStream.WriteLine(sData)
+                fhistoryStream.WriteLine(sData)
 
                 rsRecordset.MoveNext()
             Loop
-            fpendingStream.Close()
+            fhistoryStream.Close()
             If System.IO.File.Exists("OverrideHistory.log") Then
                 Process.Start("Notepad.exe", "OverrideHistory.log")
             End If
@@ -1093,7 +1093,7 @@ Public Class Main
             IO.File.AppendAllText(logFileName, Format(Now, "hh:mm:sst").ToLower & ": " & ex.StackTrace)
         Finally
             Try ' close the export stream
-                fpendingStream.Close()
+                fhistoryStream.Close()
             Catch ex As Exception
                 IO.File.AppendAllText(logFileName, Format(Now, "hh:mm:sst").ToLower & ": " & ex.Message)
                 IO.File.AppendAllText(logFileName, Format(Now, "hh:mm:sst").ToLower & ": " & ex.ToString)
@@ -1135,7 +1135,7 @@ Public Class Main
     Private Sub btnFailed_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFailed.Click
 
         Dim sSQL As String
-        Dim fpendingStream As StreamWriter = Nothing
+        Dim ffailureStream As StreamWriter = Nothing
 
         showHourglassPointer()
 
@@ -1155,7 +1155,7 @@ Public Class Main
             End Try
 
             If System.IO.File.Exists("FailureHistory.log") Then System.IO.File.Delete("FailureHistory.log")
-            fpendingStream = New System.IO.StreamWriter("FailureHistory.log", False)
+            ffailureStream = New System.IO.StreamWriter("FailureHistory.log", False)
 
             '       and we read all of the history records
             sSQL = "SELECT fEndTime, fEndDate, fOPCTagName, TZ.fName AS ZoneName, TZ.fZoneNumber, fDeviceAddress, " & _
@@ -1171,8 +1171,8 @@ Public Class Main
 
             ' showRequestHistory drops tbl_Failed_temp itself. This method still owns and closes
             ' the stream.
-            showRequestHistory(sSQL, "tbl_Failed_temp", fpendingStream)
-            fpendingStream.Close()
+            showRequestHistory(sSQL, "tbl_Failed_temp", ffailureStream)
+            ffailureStream.Close()
 
             If System.IO.File.Exists("FailureHistory.log") Then
                 Process.Start("Notepad.exe", "FailureHistory.log")
@@ -1184,7 +1184,7 @@ Public Class Main
             IO.File.AppendAllText(logFileName, Format(Now, "hh:mm:sst").ToLower & ": " & ex.StackTrace)
         Finally
             Try ' close the export stream
-                fpendingStream.Close()
+                ffailureStream.Close()
             Catch ex As Exception
                 IO.File.AppendAllText(logFileName, Format(Now, "hh:mm:sst").ToLower & ": " & ex.Message)
                 IO.File.AppendAllText(logFileName, Format(Now, "hh:mm:sst").ToLower & ": " & ex.ToString)
@@ -1203,45 +1203,45 @@ Public Class Main
     ''' the connection.
     ''' </summary>
     Sub showRequestHistory(ByVal thisSQL As String, ByVal sTableName As String, ByRef theFile As StreamWriter)
-        Dim rrecordset As ADODB.Recordset = Nothing
+        Dim rsRecordset As ADODB.Recordset = Nothing
         Dim sData As String = ""
 
         Try
 
             activeConn.Execute(thisSQL)
-            rrecordset = activeConn.Execute("SELECT * FROM " & sTableName)
+            rsRecordset = activeConn.Execute("SELECT * FROM " & sTableName)
 
-            Do While Not rrecordset.EOF
+            Do While Not rsRecordset.EOF
                 Dim iTimeDuration = 0
-                If Not IsDBNull(rrecordset.Fields("fTimeDuration").Value) Then
-                    iTimeDuration = rrecordset.Fields("fTimeDuration").Value
+                If Not IsDBNull(rsRecordset.Fields("fTimeDuration").Value) Then
+                    iTimeDuration = rsRecordset.Fields("fTimeDuration").Value
                 End If
                 Dim iDurationMinutes = 0
-                If Not IsDBNull(rrecordset.Fields("fDurationMinutes").Value) Then
-                    iDurationMinutes = rrecordset.Fields("fDurationMinutes").Value
+                If Not IsDBNull(rsRecordset.Fields("fDurationMinutes").Value) Then
+                    iDurationMinutes = rsRecordset.Fields("fDurationMinutes").Value
                 End If
 
                 Dim sTimeString As String = getTimeString(iTimeDuration, iDurationMinutes)
 
-                sData = sTimeString & " on " & rrecordset.Fields("fSchedulerExecuteDate").Value & " at " & rrecordset.Fields("fSchedulerExecuteTime").Value & " for Zone #" & rrecordset.Fields("fZoneNumber").Value & " (" & rrecordset.Fields("ZoneName").Value & ")"
+                sData = sTimeString & " on " & rsRecordset.Fields("fSchedulerExecuteDate").Value & " at " & rsRecordset.Fields("fSchedulerExecuteTime").Value & " for Zone #" & rsRecordset.Fields("fZoneNumber").Value & " (" & rsRecordset.Fields("ZoneName").Value & ")"
 
-                If rrecordset.Fields("fType").Value = SCHEDULED_OVERRIDE Then
-                    Dim dtExecuteDate As Date = rrecordset.Fields("fSchedulerExecuteDate").Value
-                    Dim dtExecuteTime As Date = rrecordset.Fields("fSchedulerExecuteTime").Value
+                If rsRecordset.Fields("fType").Value = SCHEDULED_OVERRIDE Then
+                    Dim dtExecuteDate As Date = rsRecordset.Fields("fSchedulerExecuteDate").Value
+                    Dim dtExecuteTime As Date = rsRecordset.Fields("fSchedulerExecuteTime").Value
                     Dim dtExecute As Date = New Date(dtExecuteDate.Year, dtExecuteDate.Month, dtExecuteDate.Day, dtExecuteTime.Hour, dtExecuteTime.Minute, 0)
 
-                    sData = "SCHEDULED " & sTimeString & " on " & rrecordset.Fields("fSchedulerExecuteDate").Value & _
-                      " at " & rrecordset.Fields("fSchedulerExecuteTime").Value & " for Zone #" & rrecordset.Fields("fZoneNumber").Value & _
-                      " (" & rrecordset.Fields("ZoneName").Value & ")"
+                    sData = "SCHEDULED " & sTimeString & " on " & rsRecordset.Fields("fSchedulerExecuteDate").Value & _
+                      " at " & rsRecordset.Fields("fSchedulerExecuteTime").Value & " for Zone #" & rsRecordset.Fields("fZoneNumber").Value & _
+                      " (" & rsRecordset.Fields("ZoneName").Value & ")"
 
                 Else
-                    sData = "IMMEDIATE " & sTimeString & " on " & rrecordset.Fields("fStartDate").Value & _
-                       " at " & rrecordset.Fields("fStartTime").Value & " for Zone #" & rrecordset.Fields("fZoneNumber").Value & _
-                      " (" & rrecordset.Fields("ZoneName").Value & ")"
+                    sData = "IMMEDIATE " & sTimeString & " on " & rsRecordset.Fields("fStartDate").Value & _
+                       " at " & rsRecordset.Fields("fStartTime").Value & " for Zone #" & rsRecordset.Fields("fZoneNumber").Value & _
+                      " (" & rsRecordset.Fields("ZoneName").Value & ")"
                 End If
                 theFile.WriteLine(sData)
 
-                rrecordset.MoveNext()
+                rsRecordset.MoveNext()
             Loop
         Catch ex As Exception
             IO.File.AppendAllText(logFileName, Format(Now, "hh:mm:sst").ToLower & ": " & ex.Message)
@@ -1250,7 +1250,7 @@ Public Class Main
         Finally
 
             Try ' close the databases
-                rrecordset.Close()
+                rsRecordset.Close()
             Catch ex As Exception
                 IO.File.AppendAllText(logFileName, Format(Now, "hh:mm:sst").ToLower & ": " & ex.Message)
                 IO.File.AppendAllText(logFileName, Format(Now, "hh:mm:sst").ToLower & ": " & ex.ToString)

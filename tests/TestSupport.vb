@@ -79,7 +79,7 @@ Public Module TestSupport
     ''' <summary>Runs a heartbeat that reads back to midnight, so that the tests pass at any hour.</summary>
     Public Sub Tick(ByVal window As Main)
         SetField(window, "bFirstTime", False)
-        SetField(window, "sLastUpdateTime", Now.Date)
+        SetField(window, "dtLastUpdateTime", Now.Date)
         RunHandler(window, "timerHeartbeat_Tick")
     End Sub
 
